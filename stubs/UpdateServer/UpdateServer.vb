@@ -25,10 +25,11 @@ Public Class UpdateServer
 
     Public Shared Sub Main(ByVal args() As String)
         updateFolder = args(0)
+        Dim address As String = "http://localhost:8765/UpdateFileService.asmx"
         Dim host As New ServiceHost(GetType(UpdateServer))
-        host.AddServiceEndpoint(GetType(UpdateServer), New BasicHttpBinding(), "http://localhost:8765/UpdateFileService.asmx")
+        host.AddServiceEndpoint(GetType(UpdateServer), New BasicHttpBinding(), address)
         host.Open()
-        Console.WriteLine("Serving " & updateFolder & " at http://localhost:8765/UpdateFileService.asmx")
+        Console.WriteLine("Serving " & updateFolder & " at " & address)
         Thread.Sleep(Timeout.Infinite)
     End Sub
 End Class
